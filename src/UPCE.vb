@@ -572,7 +572,7 @@ Public Class UPCE
             Return Width
         End Get
         Set(ByVal Value)
-            If Width > 0 Then
+            If Value > 0 Then
                 Width = Value
             Else
                 Throw New Exception("Barcode cannot have negative width.")
@@ -598,7 +598,7 @@ Public Class UPCE
             Return Scale
         End Get
         Set(ByVal Value)
-            If Scale > 0 Then
+            If Value > 0 Then
                 Scale = Value
             Else
                 Throw New Exception("Barcode cannot have negative scale.")
