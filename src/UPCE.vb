@@ -673,7 +673,7 @@ Public Class UPCE
             dummygraph = Graphics.FromImage(dummyimg)
             separate = dummygraph.MeasureString(CaptionText, capfont).Height / Resolution
 
-            If titleenabled Then
+            If captionenabled Then
                 If Value > -1 * separate Then
                     CaptionSeparation = Value
                 Else
