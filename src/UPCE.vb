@@ -328,8 +328,7 @@ Public Class UPCE
         'Add the Bar Code Ending Array
         strExternal = strExternal + strEnd
 
-        ' DrawAsImage reads and pads this field, so getPattern must run first for any bars to be
-        ' drawn.
+        ' DrawAsImage reads this field, so getPattern must run first for any bars to be drawn.
         Pattern = strExternal
         Return strExternal
     End Function
@@ -421,15 +420,13 @@ Public Class UPCE
 
         If Len(Pattern) > 0 Then
 
-            'Quiet zone added before the control pattern
-            Pattern = "000000000" + Pattern
-            ' The nine-zero padding is written back into Pattern, so each draw widens the stored
-            ' pattern by 18 modules.
-            Pattern = Pattern + ("000000000")
+            'Quiet zones added before and after the control pattern, on a copy so that Pattern
+            'keeps what getPattern built.
+            Dim paddedPattern As String = "000000000" + Pattern + "000000000"
 
-            For intRet = 1 To Len(Pattern)
+            For intRet = 1 To Len(paddedPattern)
                 'drawing the barcode pattern
-                If Mid(Pattern, intRet, 1) = "1" Then
+                If Mid(paddedPattern, intRet, 1) = "1" Then
                     ' Positions 1 to 12 are the nine quiet-zone modules plus the 101 start guard,
                     ' and positions past 54 (9 + 3 + 42 data modules) are the 010101 end guard and
                     ' trailing quiet zone. These guard bars are drawn taller, stopping 7 * Scale
