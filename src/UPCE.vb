@@ -429,10 +429,11 @@ Public Class UPCE
                 If Mid(paddedPattern, intRet, 1) = "1" Then
                     ' Positions 1 to 12 are the nine quiet-zone modules plus the 101 start guard,
                     ' and positions past 54 (9 + 3 + 42 data modules) are the 010101 end guard and
-                    ' trailing quiet zone. These guard bars are drawn taller, stopping 7 * Scale
-                    ' short of the bar height, while data bars stop above the digit text.
+                    ' trailing quiet zone. These guard bars are drawn taller, stopping
+                    ' OuterLineTrim * Scale short of the bar height, while data bars stop above
+                    ' the digit text.
                     If intRet <= 12 Or intRet > (54) Then
-                        g.FillRectangle(fontColor, xpos, ypos, ScaleUnit * Scale, DesiredHeigth - 7 * Scale)
+                        g.FillRectangle(fontColor, xpos, ypos, ScaleUnit * Scale, DesiredHeigth - CodeLineTrim * Scale)
                     Else
                         g.FillRectangle(fontColor, xpos, ypos, ScaleUnit * Scale, DesiredHeigth - textHeightBarCode)
                     End If
