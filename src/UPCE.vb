@@ -373,8 +373,8 @@ Public Class UPCE
 
         IncrementFromLeft = HorizontalMargin
 
-        FirstDigitFont = New Font("Times New Roman", 12 * Scale, FontStyle.Regular)
-        captionFontMid = New Font("Times New Roman", FirstDigitFont.Size - 2 * Scale, FontStyle.Regular)
+        FirstDigitFont = New Font(UPCcodeFont.FontFamily, 12 * Scale, UPCcodeFont.Style)
+        captionFontMid = New Font(UPCcodeFont.FontFamily, FirstDigitFont.Size - 2 * Scale, UPCcodeFont.Style)
 
         ' The caller's page unit, page scale and rendering settings are saved here and restored at
         ' the end, so the switch to pixel units below does not carry over to the caller.
