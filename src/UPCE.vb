@@ -284,18 +284,18 @@ Public Class UPCE
             If Mid(strCodeMidLeft, 3, 3) = "000" Or Mid(strCodeMidLeft, 3, 3) = "100" Or Mid(strCodeMidLeft, 3, 3) = "200" Then
                 strPattern = strPattern + Mid(strCodeMidLeft, 1, 2) + Mid(strCodeMidRight, 3, 3) + Mid(strCodeMidLeft, 3, 1)
             ElseIf Mid(strCodeMidLeft, 4, 2) = "00" Then
-                ' The right five digits must read as less than 99, so only their last two digits
+                ' The right five digits must read as 99 or less, so only their last two digits
                 ' carry into the short code, followed by the marker 3. Example: "012300000459"
                 ' gives "0123453", then "01234539".
-                If (Val(strCodeMidRight) < 99) Then
+                If (Val(strCodeMidRight) <= 99) Then
                     strPattern = strPattern + Mid(strCodeMidLeft, 1, 3) + Mid(strCodeMidRight, 4, 2) + "3"
                 Else
                     Throw New Exception("Invalid Product Code For UPC-E")
                 End If
             ElseIf Mid(strCodeMidLeft, 5, 1) = "0" Then
-                ' The right part must read 0 to 8, so its last digit follows four left digits and
+                ' The right part must read 0 to 9, so its last digit follows four left digits and
                 ' the marker 4.
-                If (Val(strCodeMidRight) < 9) Then
+                If (Val(strCodeMidRight) <= 9) Then
                     strPattern = strPattern + Mid(strCodeMidLeft, 1, 4) + Mid(strCodeMidRight, 5, 1) + "4"
                 Else
                     Throw New Exception("Invalid Product Code For UPC-E")
@@ -500,13 +500,13 @@ Public Class UPCE
                     If Mid(startMID, 3, 3) = "000" Or Mid(startMID, 3, 3) = "100" Or Mid(startMID, 3, 3) = "200" Then
                         tmpCode = tmpCode & Mid(startMID, 1, 2) & Mid(endMID, 3, 3) & Mid(startMID, 3, 1)
                     ElseIf Mid(startMID, 4, 2) = "00" Then
-                        If (Val(endMID) < 99) Then
+                        If (Val(endMID) <= 99) Then
                             tmpCode = tmpCode & Mid(startMID, 1, 3) & Mid(endMID, 4, 2) & "3"
                         Else
                             Throw New Exception("Invalid Product Code For UPC-E")
                         End If
                     ElseIf Mid(startMID, 5, 1) = "0" Then
-                        If (Val(endMID) < 9) Then
+                        If (Val(endMID) <= 9) Then
                             tmpCode = tmpCode & Mid(startMID, 1, 4) & Mid(endMID, 5, 1) & "4"
                         Else
                             Throw New Exception("Invalid Product Code For UPC-E")
