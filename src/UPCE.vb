@@ -371,7 +371,7 @@ Public Class UPCE
         sf2 = New StringFormat()
         sf2.Alignment = StringAlignment.Near
 
-        IncrementFromLeft = HorizontalMargin
+        IncrementFromLeft = HorizontalMargin * Resolution
 
         FirstDigitFont = New Font(UPCcodeFont.FontFamily, 12 * Scale, UPCcodeFont.Style)
         captionFontMid = New Font(UPCcodeFont.FontFamily, FirstDigitFont.Size - 2 * Scale, UPCcodeFont.Style)
