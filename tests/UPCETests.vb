@@ -24,13 +24,14 @@ Public Class UPCETests
         Return picture.GetPixel(Int(x + 0.5), y).R < 128
     End Function
 
-    Private Shared Function BlackRows(ByVal picture As Bitmap, ByVal top As Integer, ByVal bottom As Integer) As Integer
-        Dim x, y As Integer
+    Private Shared Function BlackPixels(ByVal picture As Bitmap, ByVal top As Integer, ByVal bottom As Integer) As Integer
+        Dim x, y, count As Integer
         For y = top To bottom - 1
             For x = 0 To picture.Width - 1
-                If IsBlack(picture, x, y) Then BlackRows = BlackRows + 1
+                If IsBlack(picture, x, y) Then count = count + 1
             Next
         Next
+        Return count
     End Function
 
     Friend Shared Sub AssertBars(ByVal picture As Bitmap, ByVal pattern As String)
@@ -136,8 +137,8 @@ Public Class UPCETests
             top = top + 1
         Loop
         Assert.True(top > 5)
-        Assert.True(BlackRows(picture, 0, top) > 0)
-        Assert.True(BlackRows(picture, top + 72, picture.Height) > 0)
+        Assert.True(BlackPixels(picture, 0, top) > 0)
+        Assert.True(BlackPixels(picture, top + 72, picture.Height) > 0)
     End Sub
 
     <Fact>
@@ -164,10 +165,10 @@ Public Class UPCETests
 
     <Fact>
     Public Sub DigitsTakeFaceAndStyleFromFontBarCode()
-        Dim regular As Integer = BlackRows(Draw(OneInchCode()), 59, 86)
+        Dim regular As Integer = BlackPixels(Draw(OneInchCode()), 59, 86)
         Dim barcode As UPCE = OneInchCode()
         barcode.FontBarCode = New Font("Times New Roman", 10, FontStyle.Bold)
-        Assert.True(BlackRows(Draw(barcode), 59, 86) > regular)
+        Assert.True(BlackPixels(Draw(barcode), 59, 86) > regular)
     End Sub
 
     <Fact>
