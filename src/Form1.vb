@@ -16,10 +16,6 @@ Public Class Form1
         btnDraw.Text = "Draw"
         picBarCode.SetBounds(12, 44, 200, 120)
         Controls.AddRange(New Control() {txtCode, btnDraw, picBarCode})
-
-        'One inch each way; the 72-inch defaults make an image thousands of pixels wide.
-        barcode.BarCodeWidth = 1
-        barcode.BarCodeHeight = 1
     End Sub
 
     Private Sub btnDraw_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDraw.Click

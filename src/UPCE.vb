@@ -67,7 +67,8 @@ Public Class UPCE
         'graphic printing attribute into the actual size of the bitmap needed
         'to accomodate/make/print the barcode.
 
-        Dim totalSize As SizeF = New SizeF((Width * Scale + 2 * (HorizontalMargin)) * Resolution, (Height * Scale + 2 * (VerticalMargin)) * Resolution)
+        'Width and Height are in points, 72 to the inch, and the margins in inches.
+        Dim totalSize As SizeF = New SizeF((Width * Scale / 72 + 2 * (HorizontalMargin)) * Resolution, (Height * Scale / 72 + 2 * (VerticalMargin)) * Resolution)
 
         'Scratch bitmap used to measure the text.
         Dim drawdummy As Bitmap = New Bitmap(totalSize.Width, _
@@ -122,8 +123,8 @@ Public Class UPCE
 
         graphimage.Dispose()
         drawdummy.Dispose()
-        ' With the defaults (Width 72, Scale 1, margins 0.1, Resolution 72) the width is (72 * 1 +
-        ' 2 * 0.1) * 72 = 5198.4, which is made whole when the bitmap is created.
+        ' With the defaults (Width 72, Scale 1, margins 0.1, Resolution 72) the width is (72 * 1 / 72 +
+        ' 2 * 0.1) * 72 = 86.4, which is made whole when the bitmap is created.
         Return totalSize
     End Function
     Public Function CreateBMP() As Bitmap

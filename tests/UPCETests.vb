@@ -1,13 +1,11 @@
 Public Class UPCETests
-    'With one-inch settings at 72 dpi the bars start after the 0.1 inch margin (7.2 pixels) and
+    'With the one-inch defaults at 72 dpi the bars start after the 0.1 inch margin (7.2 pixels) and
     'the nine-module quiet zone, one pixel a module; data bars reach from the top down to row 58.
     Const BarsLeft As Single = 16.2
     Const BarRow As Integer = 20
 
     Private Shared Function OneInchCode() As UPCE
         Dim barcode As New UPCE
-        barcode.BarCodeWidth = 1
-        barcode.BarCodeHeight = 1
         barcode.getPattern("01234505")
         Return barcode
     End Function
@@ -94,8 +92,8 @@ Public Class UPCETests
     <Fact>
     Public Sub ImageSizeFollowsTheSettingsAndGrowsWithTitleAndCaption()
         Dim barcode As New UPCE
-        barcode.BarCodeWidth = 1
-        barcode.BarCodeHeight = 1
+        'The defaults are one inch each way at 72 dpi, with a 0.1 inch margin all round.
+        Assert.Equal(New Size(86, 86), barcode.CreateBMP().Size)
         barcode.BarCodeScale = 2
         barcode.PicResolution = 100
         barcode.MarginHoriz = 0.2
@@ -155,8 +153,6 @@ Public Class UPCETests
     Public Sub GuardBarsStopOuterLineTrimShortOfTheBars()
         Dim barcode As New UPCE
         barcode.OuterLineTrim = 20
-        barcode.BarCodeWidth = 1
-        barcode.BarCodeHeight = 1
         barcode.getPattern("01234505")
         Dim picture As Bitmap = Draw(barcode)
         Assert.True(IsBlack(picture, BarsLeft, 50))
