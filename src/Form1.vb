@@ -19,16 +19,10 @@ Public Class Form1
     End Sub
 
     Private Sub btnDraw_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDraw.Click
-        Dim barcodePicture As Bitmap
-        Dim barcodeGraph As Graphics
         Try
             barcode.NumberCode = txtCode.Text
             barcode.getPattern(barcode.NumberCode)
-            barcodePicture = barcode.CreateBMP()
-            barcodeGraph = Graphics.FromImage(barcodePicture)
-            barcode.DrawAsImage(barcodeGraph)
-            barcodeGraph.Dispose()
-            picBarCode.Image = barcodePicture
+            picBarCode.Image = barcode.DrawAsImage(Nothing)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try

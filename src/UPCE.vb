@@ -365,6 +365,8 @@ Public Class UPCE
         Dim fontColor As SolidBrush
 
         barcodeImg = CreateBMP()
+        'Everything is drawn on the image that is returned.
+        g = Graphics.FromImage(barcodeImg)
 
         sf = New StringFormat()
         sf.Alignment = StringAlignment.Center
@@ -377,8 +379,7 @@ Public Class UPCE
         FirstDigitFont = New Font(UPCcodeFont.FontFamily, 12 * Scale, UPCcodeFont.Style)
         captionFontMid = New Font(UPCcodeFont.FontFamily, FirstDigitFont.Size - 2 * Scale, UPCcodeFont.Style)
 
-        ' The caller's page unit, page scale and rendering settings are saved here and restored at
-        ' the end, so the switch to pixel units below does not carry over to the caller.
+        ' The page unit, page scale and rendering settings are saved here and restored at the end.
         originalstate = g.Save()
         g.PageUnit = GraphicsUnit.Pixel
         g.PageScale = 1
@@ -474,6 +475,7 @@ Public Class UPCE
 
         g.Restore(originalstate)
         Clipboard.SetDataObject(g)
+        g.Dispose()
         Return barcodeImg
     End Function
 

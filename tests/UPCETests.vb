@@ -11,11 +11,8 @@ Public Class UPCETests
     End Function
 
     Private Shared Function Draw(ByVal barcode As UPCE) As Bitmap
-        Dim picture As Bitmap = barcode.CreateBMP()
-        Dim g As Graphics = Graphics.FromImage(picture)
-        barcode.DrawAsImage(g)
-        g.Dispose()
-        Return picture
+        'The drawing must come back in the returned image, not on the Graphics handed in.
+        Return barcode.DrawAsImage(Graphics.FromImage(New Bitmap(1, 1)))
     End Function
 
     Private Shared Function IsBlack(ByVal picture As Bitmap, ByVal x As Single, ByVal y As Integer) As Boolean
