@@ -474,7 +474,7 @@ Public Class UPCE
         End If
 
         g.Restore(originalstate)
-        Clipboard.SetDataObject(g)
+        Clipboard.SetDataObject(barcodeImg)
         g.Dispose()
         Return barcodeImg
     End Function
