@@ -123,6 +123,7 @@ Public Class UPCE
 
         graphimage.Dispose()
         drawdummy.Dispose()
+        sf.Dispose()
         ' With the defaults (Width 72, Scale 1, margins 0.1, Resolution 72) the width is (72 * 1 / 72 +
         ' 2 * 0.1) * 72 = 86.4, which is made whole when the bitmap is created.
         Return totalSize
@@ -150,6 +151,7 @@ Public Class UPCE
             ' A new 32-bit ARGB bitmap starts fully transparent, so clearing to white gives the
             ' bars a solid background.
             barcodeGraph.Clear(Color.White)
+            barcodeGraph.Dispose()
 
             'Return the unaffected Bitmap.  
             Return barcodePicture
@@ -476,6 +478,11 @@ Public Class UPCE
         g.Restore(originalstate)
         Clipboard.SetDataObject(barcodeImg)
         g.Dispose()
+        sf.Dispose()
+        sf2.Dispose()
+        FirstDigitFont.Dispose()
+        captionFontMid.Dispose()
+        fontColor.Dispose()
         Return barcodeImg
     End Function
 
