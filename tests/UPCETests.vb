@@ -183,11 +183,7 @@ Public Class UPCETests
         Assert.Equal("Lower Your Trim Value.", MessageOf(Sub() barcode.OuterLineTrim = 2))
         barcode.OuterLineTrim = 1.5
         Assert.Equal(1.5F, CSng(barcode.OuterLineTrim))
-    End Sub
-
-    <Fact>
-    Public Sub WidthAndScaleTestTheNewValue()
-        Dim barcode As New UPCE
+        'Width and scale test the new value, not the one they hold.
         Assert.Equal("Barcode cannot have negative width.", MessageOf(Sub() barcode.BarCodeWidth = -1))
         barcode.BarCodeWidth = 1
         Assert.Equal(1.0F, CSng(barcode.BarCodeWidth))
