@@ -79,7 +79,6 @@ Public Class UPCE
 
         Dim textHeightTitle As Single = 0
         Dim textHeightCaption As Single = 0
-        Dim sf As New StringFormat(StringFormat.GenericTypographic)
 
 
         'STEP 3 - FIND HEIGHT OF FONTS
@@ -123,7 +122,6 @@ Public Class UPCE
 
         graphimage.Dispose()
         drawdummy.Dispose()
-        sf.Dispose()
         ' With the defaults (Width 72, Scale 1, margins 0.1, Resolution 72) the width is (72 * 1 / 72 +
         ' 2 * 0.1) * 72 = 86.4, which is made whole when the bitmap is created.
         Return totalSize
