@@ -17,7 +17,7 @@ Public Class UPCE
     Private Caption As String = ""
     Private Title As String = ""
     Private TitleSeparation As Single = 0
-    Private CaptionSeparation As Single = -0 * Scale
+    Private CaptionSeparation As Single = 0
     Private titlecentered As Boolean = True
     Private captioncentered As Boolean = True
     Private HorizontalMargin As Single = 0.1
