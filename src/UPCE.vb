@@ -434,7 +434,7 @@ Public Class UPCE
                     ' trailing quiet zone. These guard bars are drawn taller, stopping
                     ' OuterLineTrim * Scale short of the bar height, while data bars stop above
                     ' the digit text.
-                    If intRet <= 12 Or intRet > (54) Then
+                    If intRet <= 12 Or intRet > 54 Then
                         g.FillRectangle(fontColor, xpos, ypos, ScaleUnit * Scale, DesiredHeigth - CodeLineTrim * Scale)
                     Else
                         g.FillRectangle(fontColor, xpos, ypos, ScaleUnit * Scale, DesiredHeigth - textHeightBarCode)
