@@ -348,7 +348,7 @@ Public Class UPCE
         Dim intRet As Integer
 
         Dim barCodePointSize As PointF
-        Dim textHeightBarCode As Object
+        Dim textHeightBarCode As Single
 
         ' One module is 72 / Resolution units times Scale: 1 pixel at 72 dpi and Scale 1, or 0.24
         ' at 300 dpi.
