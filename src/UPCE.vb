@@ -189,7 +189,7 @@ Public Class UPCE
 
         Dim strPatternL As String = ""
         Dim strExternal As String = ""
-        Dim strInteger As String
+        Dim strParity As String
 
 
         Dim strPatterns() As String = { _
@@ -318,10 +318,10 @@ Public Class UPCE
         ' Each of the six parity letters picks the odd or even seven-module table for digits 2 to
         ' 7 of the 8-digit code. This gives 42 modules, or 51 with the start and end guards.
         For intEvaluate = 1 To Len(strPatternL)
-            strInteger = Mid(strPatternL, intEvaluate, 1)
-            If strInteger = "E" Then
+            strParity = Mid(strPatternL, intEvaluate, 1)
+            If strParity = "E" Then
                 strExternal = strExternal + strPatternsEven(Val(Mid(inputStr, intEvaluate + 1, 1)))
-            ElseIf strInteger = "O" Then
+            ElseIf strParity = "O" Then
                 strExternal = strExternal + strPatterns(Val(Mid(inputStr, intEvaluate + 1, 1)))
             End If
         Next
