@@ -492,7 +492,6 @@ Public Class UPCE
         End Get
         Set(ByVal Value As String)
             Dim intReg As Integer = 0
-            Dim bolRet As Boolean = False
             ' Only the 8-digit path checks the leading digit and that every character is 0 to 9. A
             ' 12-digit value is compressed by the same rules as getPattern, and its last digit is
             ' kept as the check digit.
@@ -544,9 +543,7 @@ Public Class UPCE
                         End If
                     Next
 
-                    If bolRet = False Then
-                        Code = Value
-                    End If
+                    Code = Value
                 End If
 
             End If
