@@ -179,7 +179,7 @@ Public Class UPCE
         '4) Build the pattern
         '5) End with a six bar pattern (010101)
 
-        Dim strPattern As String = "" 'code output
+        Dim strCode As String = "" 'code output
         Dim strBeg As String = "101" 'Start of every UPC-E code
         Dim strEnd As String = "010101" 'End of every UPC-E code
         Dim intSystemNum As String = ""
@@ -188,7 +188,7 @@ Public Class UPCE
         Dim strCodeMidRight As String = ""
 
         Dim strPatternL As String = ""
-        Dim strExternal As String = ""
+        Dim strPattern As String = ""
         Dim strParity As String
 
 
@@ -260,7 +260,7 @@ Public Class UPCE
         ' Code holds the raw input here and is replaced by the 8-digit form once compression
         ' succeeds. If compression throws, Code keeps the 12-digit input.
         Code = inputStr
-        strExternal = strExternal + strBeg 'add the beginning to the pattern
+        strPattern = strPattern + strBeg 'add the beginning to the pattern
 
         If intSystemNum = "0" Then
             ' The last character, the check digit, selects the row of six parity letters. Number
@@ -273,7 +273,7 @@ Public Class UPCE
         End If
 
         ' The compact code always begins with the number system digit.
-        strPattern = intSystemNum + strPattern
+        strCode = intSystemNum + strCode
 
         If bolConvert = False Then
             strCodeMidLeft = Mid(inputStr, 2, 5)
@@ -283,13 +283,13 @@ Public Class UPCE
             ' "012000003455" splits into "12000" and "00345". The "000" at the third place gives
             ' "0" + "12" + "345" + "0", and appending the last digit gives "01234505".
             If Mid(strCodeMidLeft, 3, 3) = "000" Or Mid(strCodeMidLeft, 3, 3) = "100" Or Mid(strCodeMidLeft, 3, 3) = "200" Then
-                strPattern = strPattern + Mid(strCodeMidLeft, 1, 2) + Mid(strCodeMidRight, 3, 3) + Mid(strCodeMidLeft, 3, 1)
+                strCode = strCode + Mid(strCodeMidLeft, 1, 2) + Mid(strCodeMidRight, 3, 3) + Mid(strCodeMidLeft, 3, 1)
             ElseIf Mid(strCodeMidLeft, 4, 2) = "00" Then
                 ' The right five digits must read as 99 or less, so only their last two digits
                 ' carry into the short code, followed by the marker 3. Example: "012300000459"
                 ' gives "0123453", then "01234539".
                 If (Val(strCodeMidRight) <= 99) Then
-                    strPattern = strPattern + Mid(strCodeMidLeft, 1, 3) + Mid(strCodeMidRight, 4, 2) + "3"
+                    strCode = strCode + Mid(strCodeMidLeft, 1, 3) + Mid(strCodeMidRight, 4, 2) + "3"
                 Else
                     Throw New Exception("Invalid Product Code For UPC-E")
                 End If
@@ -297,7 +297,7 @@ Public Class UPCE
                 ' The right part must read 0 to 9, so its last digit follows four left digits and
                 ' the marker 4.
                 If (Val(strCodeMidRight) <= 9) Then
-                    strPattern = strPattern + Mid(strCodeMidLeft, 1, 4) + Mid(strCodeMidRight, 5, 1) + "4"
+                    strCode = strCode + Mid(strCodeMidLeft, 1, 4) + Mid(strCodeMidRight, 5, 1) + "4"
                 Else
                     Throw New Exception("Invalid Product Code For UPC-E")
                 End If
@@ -305,13 +305,13 @@ Public Class UPCE
                 ' Otherwise all five left digits are kept. The right part must read 5 to 9 so that
                 ' its last digit alone can stand in for it.
                 If Val(strCodeMidRight) >= 5 And Val(strCodeMidRight) <= 9 Then
-                    strPattern = strPattern + Mid(strCodeMidLeft, 1, 5) + Right(strCodeMidRight, 1)
+                    strCode = strCode + Mid(strCodeMidLeft, 1, 5) + Right(strCodeMidRight, 1)
                 Else
                     Throw New Exception("Invalid Product Code For UPC-E")
                 End If
             End If
-            strPattern = strPattern + intLastDigit
-            inputStr = strPattern
+            strCode = strCode + intLastDigit
+            inputStr = strCode
             Code = inputStr
         End If
 
@@ -320,18 +320,18 @@ Public Class UPCE
         For intEvaluate = 1 To Len(strPatternL)
             strParity = Mid(strPatternL, intEvaluate, 1)
             If strParity = "E" Then
-                strExternal = strExternal + strPatternsEven(Val(Mid(inputStr, intEvaluate + 1, 1)))
+                strPattern = strPattern + strPatternsEven(Val(Mid(inputStr, intEvaluate + 1, 1)))
             ElseIf strParity = "O" Then
-                strExternal = strExternal + strPatterns(Val(Mid(inputStr, intEvaluate + 1, 1)))
+                strPattern = strPattern + strPatterns(Val(Mid(inputStr, intEvaluate + 1, 1)))
             End If
         Next
 
         'Add the Bar Code Ending Array
-        strExternal = strExternal + strEnd
+        strPattern = strPattern + strEnd
 
         ' DrawAsImage reads this field, so getPattern must run first for any bars to be drawn.
-        Pattern = strExternal
-        Return strExternal
+        Pattern = strPattern
+        Return strPattern
     End Function
     Public Function DrawAsImage(ByVal g As Graphics) As Bitmap
 
