@@ -347,7 +347,7 @@ Public Class UPCE
         Dim barcodeImg As Bitmap
         Dim intRet As Integer
 
-        Dim barCodePointSize As PointF
+        Dim barCodePointSize As SizeF
         Dim textHeightBarCode As Single
 
         ' One module is 72 / Resolution units times Scale: 1 pixel at 72 dpi and Scale 1, or 0.24
@@ -452,9 +452,9 @@ Public Class UPCE
         barCodePointSize = g.MeasureString(Mid(Code, 1, 1), captionFontMid)
         ' The number system digit sits left of the bars, with its right edge nine modules in,
         ' which is the width of the quiet zone.
-        g.DrawString(Mid(Code, 1, 1), captionFontMid, fontColor, IncrementFromLeft + 9 * Scale * ScaleUnit - barCodePointSize.X, DesiredHeigth - barCodePointSize.Y + ypos)
+        g.DrawString(Mid(Code, 1, 1), captionFontMid, fontColor, IncrementFromLeft + 9 * Scale * ScaleUnit - barCodePointSize.Width, DesiredHeigth - barCodePointSize.Height + ypos)
         '11 in width separation from the end
-        g.DrawString(Mid(Code, 8, 1), captionFontMid, fontColor, IncrementFromLeft + DesiredWidth * Scale - (11 * ScaleUnit) + 11 * ScaleUnit * (Scale = 2), DesiredHeigth - barCodePointSize.Y + ypos)
+        g.DrawString(Mid(Code, 8, 1), captionFontMid, fontColor, IncrementFromLeft + DesiredWidth * Scale - (11 * ScaleUnit) + 11 * ScaleUnit * (Scale = 2), DesiredHeigth - barCodePointSize.Height + ypos)
 
         'Drawing Caption
         sf2.Alignment = StringAlignment.Near
